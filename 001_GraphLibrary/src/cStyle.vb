@@ -86,7 +86,7 @@ Public Class cStyle
                 Return style.Item(name)
             Else
                 ' A missing own value falls back to the class for this classId and type.
-                Return base.styleClassManager.Item(classId, type)(name)
+                Return base.styleClassManager.style(classId, type)(name)
             End If
         End Get
         Set(ByVal value As Object)

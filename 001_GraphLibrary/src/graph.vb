@@ -243,10 +243,124 @@ Partial Public Class Graph
         End If
     End Sub
 
+    ''' <summary>
+    ''' Creates the node at nodes(index) and records its id. A node listed in loadedXmlData takes its
+    ''' position, lock, class, style and text from there; another gets a random position not yet in
+    ''' positions when randomPosition is set. The node's position is added to positions.
+    ''' </summary>
+    Private Sub _addNode(ByVal index As Integer, ByVal positions As List(Of String), ByVal id As String, ByVal randomPosition As Boolean)
+        Dim node As New cNode()
+        node.id = id
+        Dim xNode As XElement = loadedXmlData.Elements("nodes").Elements("node").FirstOrDefault(Function(n) n.@id = id)
+        If xNode Is Nothing Then
+            node.style = New cStyle("", Nothing, cStyleClassManager.tType.node)
+            If randomPosition Then node.pos = _randomPosition(positions)
+        Else
+            node.pos = New Point(CInt(xNode.@x), CInt(xNode.@y))
+            node.isLocked = xNode.@lock = "true"
+            node.title = xNode.Value
+            node.style = New cStyle(xNode.@style, xNode.@<class>, cStyleClassManager.tType.node)
+        End If
+        positions.Add(node.pos.X & "-" & node.pos.Y)
+        nodes(index) = node
+        nodesIndex.Add(id, index)
+    End Sub
+
+    ''' <summary>
+    ''' A random position around the origin that positions does not hold yet.
+    ''' </summary>
+    Private Function _randomPosition(ByVal positions As List(Of String)) As Point
+        Dim position As Point
+        Do
+            position = New Point(CInt(Rnd() * 400) - 200, CInt(Rnd() * 300) - 150)
+        Loop While positions.Contains(position.X & "-" & position.Y)
+        Return position
+    End Function
+
     Public Sub organize(Optional ByVal count As Integer = 1)
         If Not isReady Then Exit Sub
         For i As Integer = 1 To count
             _organize()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' One step of the force-directed layout. Every pair of nodes repels, each edge pulls its ends
+    ''' toward distance apart, and gravitation pulls toward its axis. Locked nodes stay in place.
+    ''' statsVelocity is the step's total speed.
+    ''' </summary>
+    Private Sub _organize()
+        For Each nd As cNode In nodes
+            nd.netForce = New PointF(0, 0)
+        Next
+
+        For i As Integer = 0 To nodes.GetUpperBound(0)
+            For j As Integer = i + 1 To nodes.GetUpperBound(0)
+                _pushApart(nodes(i), nodes(j), CSng(distance) ^ 2 / _squaredDistance(nodes(i), nodes(j)))
+            Next
+        Next
+
+        For Each ed As KeyValuePair(Of String, cEdge) In edges
+            Dim ends As String() = ed.Key.Split("-"c)
+            If ends(0) <> ends(1) Then
+                Dim n1 As cNode = nodes(CInt(ends(0))), n2 As cNode = nodes(CInt(ends(1)))
+                _pushApart(n1, n2, 0.1F * (distance - CSng(Math.Sqrt(_squaredDistance(n1, n2)))))
+            End If
+        Next
+
+        statsVelocity = 0
+        For Each nd As cNode In nodes
+            If gravit = gravitationType.horizontal Then nd.netForce.Y -= 0.05F * nd.pos.Y
+            If gravit = gravitationType.vertical Then nd.netForce.X -= 0.05F * nd.pos.X
+            If nd.isLocked Then
+                nd.velocity = New PointF(0, 0)
+            Else
+                nd.velocity = New PointF((nd.velocity.X + nd.netForce.X) * 0.5F, (nd.velocity.Y + nd.netForce.Y) * 0.5F)
+                nd.pos = New Point(CInt(nd.pos.X + nd.velocity.X), CInt(nd.pos.Y + nd.velocity.Y))
+                statsVelocity += CSng(Math.Sqrt(nd.velocity.X ^ 2 + nd.velocity.Y ^ 2))
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Nodes on the same spot count as 1 apart, so that they still push apart.
+    ''' </summary>
+    Private Function _squaredDistance(ByVal n1 As cNode, ByVal n2 As cNode) As Single
+        Return Math.Max(1, CSng((n2.pos.X - n1.pos.X) ^ 2 + (n2.pos.Y - n1.pos.Y) ^ 2))
+    End Function
+
+    ''' <summary>
+    ''' Adds force to both nodes along the line between them, away from each other; a negative force
+    ''' pulls them together.
+    ''' </summary>
+    Private Sub _pushApart(ByVal n1 As cNode, ByVal n2 As cNode, ByVal force As Single)
+        Dim length As Single = CSng(Math.Sqrt(_squaredDistance(n1, n2)))
+        Dim dx As Single = If(n1.pos = n2.pos, 1, (n2.pos.X - n1.pos.X) / length)
+        Dim dy As Single = (n2.pos.Y - n1.pos.Y) / length
+        n1.netForce = New PointF(n1.netForce.X - dx * force, n1.netForce.Y - dy * force)
+        n2.netForce = New PointF(n2.netForce.X + dx * force, n2.netForce.Y + dy * force)
+    End Sub
+
+    ''' <summary>
+    ''' Sets the nodes evenly on a circle of radius around the origin. Locked nodes keep their place.
+    ''' </summary>
+    Public Sub circleNodes(ByVal radius As Integer)
+        For i As Integer = 0 To nodes.GetUpperBound(0)
+            If Not nodes(i).isLocked Then
+                Dim angle As Double = 2 * Math.PI * i / nodes.Length
+                nodes(i).pos = New Point(CInt(radius * Math.Cos(angle)), CInt(radius * Math.Sin(angle)))
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Gives every node that is not locked a new random position.
+    ''' </summary>
+    Public Sub randomizeNodes()
+        Dim positions As New List(Of String)
+        For Each nd As cNode In nodes
+            If Not nd.isLocked Then nd.pos = _randomPosition(positions)
+            positions.Add(nd.pos.X & "-" & nd.pos.Y)
         Next
     End Sub
     Public Sub paint(ByVal sender As Object, ByVal e As PaintEventArgs)
