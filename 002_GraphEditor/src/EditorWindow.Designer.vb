@@ -33,6 +33,9 @@ Partial Class EditorWindow
         Me.TabEdges = New System.Windows.Forms.TabPage()
         Me.SplitContainer3 = New System.Windows.Forms.SplitContainer()
         Me.ListView1 = New System.Windows.Forms.ListView()
+        Me.ColumnFrom = New System.Windows.Forms.ColumnHeader()
+        Me.ColumnType = New System.Windows.Forms.ColumnHeader()
+        Me.ColumnTo = New System.Windows.Forms.ColumnHeader()
         Me.PropertyGrid2 = New System.Windows.Forms.PropertyGrid()
         Me.TabClasses = New System.Windows.Forms.TabPage()
         Me.SplitContainer4 = New System.Windows.Forms.SplitContainer()
@@ -207,6 +210,7 @@ Partial Class EditorWindow
         '
         'ListView1
         '
+        Me.ListView1.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnFrom, Me.ColumnType, Me.ColumnTo})
         Me.ListView1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ListView1.HideSelection = False
         Me.ListView1.Location = New System.Drawing.Point(0, 0)
@@ -215,6 +219,22 @@ Partial Class EditorWindow
         Me.ListView1.Size = New System.Drawing.Size(160, 100)
         Me.ListView1.TabIndex = 5
         Me.ListView1.UseCompatibleStateImageBehavior = False
+        Me.ListView1.View = System.Windows.Forms.View.Details
+        '
+        'ColumnFrom
+        '
+        Me.ColumnFrom.Text = "From"
+        Me.ColumnFrom.Width = 55
+        '
+        'ColumnType
+        '
+        Me.ColumnType.Text = "Type"
+        Me.ColumnType.Width = 40
+        '
+        'ColumnTo
+        '
+        Me.ColumnTo.Text = "To"
+        Me.ColumnTo.Width = 55
         '
         'PropertyGrid2
         '
@@ -626,6 +646,9 @@ Partial Class EditorWindow
     Friend WithEvents TabEdges As TabPage
     Friend WithEvents TabClasses As TabPage
     Friend WithEvents ListView1 As ListView
+    Friend WithEvents ColumnFrom As ColumnHeader
+    Friend WithEvents ColumnType As ColumnHeader
+    Friend WithEvents ColumnTo As ColumnHeader
     Friend WithEvents SplitContainer3 As SplitContainer
     Friend WithEvents PropertyGrid2 As PropertyGrid
     Friend WithEvents SplitContainer4 As SplitContainer

@@ -32,6 +32,51 @@ Public Class EditorWindow
     End Sub
 
     ''' <summary>
+    ''' Creates the graph, lets it paint the canvas after canvas_Paint, and opens a new diagram.
+    ''' </summary>
+    Private Sub EditorWindow_Load(sender As Object, e As EventArgs)
+        graph = New GraphLibrary.Graph()
+        AddHandler canvas.Paint, AddressOf graph.paint
+        MenuFileNew_Click(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Left click selects a node and starts dragging it, or clears the selection and starts panning.
+    ''' With Ctrl and a selected node it links to the node clicked, or adds a linked node where the
+    ''' canvas is empty. Right click toggles a node's lock.
+    ''' </summary>
+    Private Sub canvas_MouseDown(sender As Object, e As MouseEventArgs)
+        ' A PictureBox gets the Delete key and the wheel only while it has the focus.
+        canvas.Focus()
+        Dim index As Integer = -1
+        Dim onNode As Boolean = graph.selNodeByPosition(index, e.Location)
+        Dim mouse As New Point(e.X / graph.settings.scale - graph.settings.center.X, e.Y / graph.settings.scale - graph.settings.center.Y)
+        If e.Button = MouseButtons.Left Then
+            If selectedNode > -1 AndAlso (Control.ModifierKeys And Keys.Control) <> Keys.None Then
+                If onNode Then
+                    graph.addEdge(selectedNode, index)
+                Else
+                    graph.node(graph.addNode(selectedNode)).position = mouse
+                End If
+            ElseIf onNode Then
+                selectedNode = index
+                PropertyGrid1.SelectedObject = graph.node(index)
+                draggingNodeLock = graph.node(index).lock
+                graph.node(index).lock = True
+                draggingDelta = New Point(graph.node(index).position.X - mouse.X, graph.node(index).position.Y - mouse.Y)
+                isDragging = True
+            Else
+                selectedNode = -1
+                PropertyGrid1.SelectedObject = graph.settings
+                canvasDeltaMove = mouse
+            End If
+        ElseIf e.Button = MouseButtons.Right AndAlso onNode Then
+            graph.node(index).lock = Not graph.node(index).lock
+        End If
+        canvas.Invalidate()
+    End Sub
+
+    ''' <summary>
     ''' canvas_Paint reads Control.ModifierKeys live, so repainting on key release removes the link
     ''' line and restores the default cursor once Ctrl is let go.
     ''' </summary>
