@@ -190,6 +190,14 @@ Public Class GraphTests
         Assert.Equal(255, b.labelOpacity)
     End Sub
 
+    Private Function linkedPair(a As Point, b As Point) As Graph
+        Dim g As New Graph()
+        g.loadByString("a-b")
+        g.node("a").position = a
+        g.node("b").position = b
+        Return g
+    End Function
+
     Private Function distanceBetween(g As Graph, id1 As String, id2 As String) As Double
         Dim p1 = g.node(id1).position, p2 = g.node(id2).position
         Return Math.Sqrt((p1.X - p2.X) ^ 2 + (p1.Y - p2.Y) ^ 2)
@@ -197,10 +205,7 @@ Public Class GraphTests
 
     <Fact>
     Public Sub organizeBringsLinkedNodesToTheirDistanceAndSettles()
-        Dim g As New Graph()
-        g.loadByString("a-b")
-        g.node("a").position = New Point(0, 0)
-        g.node("b").position = New Point(10, 5)
+        Dim g = linkedPair(New Point(0, 0), New Point(10, 5))
 
         g.organize(5)
         Dim early = g.velocity
@@ -248,10 +253,7 @@ Public Class GraphTests
 
     <Fact>
     Public Sub autoScaleMovesTheTopLeftNodeToTheEdgeAndShrinksToFit()
-        Dim g As New Graph()
-        g.loadByString("a-b")
-        g.node("a").position = New Point(-50, 0)
-        g.node("b").position = New Point(690, 100)
+        Dim g = linkedPair(New Point(-50, 0), New Point(690, 100))
 
         g.autoScale(400, 300, 30)
 
@@ -261,10 +263,7 @@ Public Class GraphTests
 
     <Fact>
     Public Sub selNodeByPositionHitsOnlyInsideANode()
-        Dim g As New Graph()
-        g.loadByString("a-b")
-        g.node("a").position = New Point(0, 0)
-        g.node("b").position = New Point(100, 0)
+        Dim g = linkedPair(New Point(0, 0), New Point(100, 0))
         Dim index As Integer = -1
 
         Assert.True(g.selNodeByPosition(index, New Point(300 + 105, 200 + 5)))
