@@ -110,6 +110,19 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub resolvesARelativeBackgroundImageBesideTheOpenedFile()
+        Using bitmap As New Bitmap(20, 10)
+            bitmap.Save(Path.Combine(folder, "bg.png"), Imaging.ImageFormat.Png)
+        End Using
+        ' Set as loadGraph(path) sets it; the XElement overload throws where that one shows a message.
+        GetType(EditorWindow).GetField("openedFile", anyMember).SetValue(window, Path.Combine(folder, "graph.xml"))
+
+        invoke(window, "loadGraph", <graph><edges>a-b</edges><editor><setting name="image" value="bg.png"/></editor></graph>)
+
+        Assert.Equal(New Size(20, 10), CType(GetType(EditorWindow).GetField("canvasImage", anyMember).GetValue(window), Image).Size)
+    End Sub
+
+    <Fact>
     Public Sub exportsTheCanvasAsPng()
         placeNodes(New Point(0, 0), New Point(100, 0))
         Dim file = Path.Combine(folder, "export.png")

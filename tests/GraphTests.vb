@@ -168,7 +168,9 @@ Public Class GraphTests
         g.styleClassCreate("fresh")
         Assert.NotNull(g.styleClass("fresh"))
         Assert.Throws(Of Exception)(Sub() g.styleClassCreate("big"))
+        Dim names = g.classesNames.Count
         Assert.Throws(Of Exception)(Sub() g.styleClassCreate("not valid"))
+        Assert.Equal(names, g.classesNames.Count)
 
         g.styleClass("fresh").name = "renamed"
         Assert.Null(g.styleClass("fresh"))
@@ -178,6 +180,13 @@ Public Class GraphTests
         Assert.Throws(Of Exception)(Sub() big.ClassStyle = "huge")
         Assert.Equal("default", big.ClassStyle)
         Assert.Equal(30, big.size)
+
+        g.node("b").ClassStyle = "big"
+        big.name = "large"
+        Assert.Equal("large", g.styleClass("huge").ClassStyle)
+        Assert.Equal("large", g.node("b").ClassStyle)
+        g.load(g.getXML())
+        Assert.Equal(30, g.node("b").size)
     End Sub
 
     <Fact>
@@ -213,6 +222,18 @@ Public Class GraphTests
 
         Assert.InRange(distanceBetween(g, "a", "b"), 110, 140)
         Assert.True(g.velocity < early / 10)
+    End Sub
+
+    <Fact>
+    Public Sub organizeSpreadsNodesThatStartOnOneSpotInBothAxes()
+        Dim g As New Graph()
+        g.load(XElement.Parse("<graph><edges>a-b,b-c,c-a</edges></graph>"), False)
+
+        g.organize(100)
+
+        Dim positions = {"a", "b", "c"}.Select(Function(id) g.node(id).position).ToArray()
+        Assert.True(positions.Select(Function(p) p.X).Distinct().Count() > 1)
+        Assert.True(positions.Select(Function(p) p.Y).Distinct().Count() > 1)
     End Sub
 
     <Fact>

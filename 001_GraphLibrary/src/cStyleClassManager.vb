@@ -45,7 +45,13 @@ Public Class cStyleClassManager
 
         classes.Add(tempId, New cStyle("", Nothing, tType.node))
 
-        renameClassId(tempId, id)
+        'a refused id removes the temporary class again
+        Try
+            renameClassId(tempId, id)
+        Catch
+            classes.Remove(tempId)
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
@@ -137,6 +143,12 @@ Public Class cStyleClassManager
         classes.Add(newClassId, classes(classId))
 
         classes.Remove(classId)
+
+        'child classes, nodes and edges of this class follow it to the new id
+        For Each c In classes.Values
+            If (c.className = classId) Then c.className = newClassId
+        Next
+        base.graph.styleClassRename(classId, newClassId)
     End Function
 
     Function getClassesAsXml() As XElement

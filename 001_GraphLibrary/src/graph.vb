@@ -331,12 +331,13 @@ Partial Public Class Graph
 
     ''' <summary>
     ''' Adds force to both nodes along the line between them, away from each other; a negative force
-    ''' pulls them together.
+    ''' pulls them together. Two nodes on the same spot are pushed in a random direction.
     ''' </summary>
     Private Sub _pushApart(ByVal n1 As cNode, ByVal n2 As cNode, ByVal force As Single)
         Dim length As Single = CSng(Math.Sqrt(_squaredDistance(n1, n2)))
-        Dim dx As Single = If(n1.pos = n2.pos, 1, (n2.pos.X - n1.pos.X) / length)
-        Dim dy As Single = (n2.pos.Y - n1.pos.Y) / length
+        Dim angle As Double = 2 * Math.PI * Rnd()
+        Dim dx As Single = If(n1.pos = n2.pos, CSng(Math.Cos(angle)), (n2.pos.X - n1.pos.X) / length)
+        Dim dy As Single = If(n1.pos = n2.pos, CSng(Math.Sin(angle)), (n2.pos.Y - n1.pos.Y) / length)
         n1.netForce = New PointF(n1.netForce.X - dx * force, n1.netForce.Y - dy * force)
         n2.netForce = New PointF(n2.netForce.X + dx * force, n2.netForce.Y + dy * force)
     End Sub
@@ -810,6 +811,17 @@ Partial Public Class Graph
     End Property
     Public Sub styleClassCreate(ByVal id As String)
         styleClassManager.createNewStyle(id)
+    End Sub
+    ''' <summary>
+    ''' Points the style of every node and edge in class classId at newClassId.
+    ''' </summary>
+    Friend Sub styleClassRename(ByVal classId As String, ByVal newClassId As String)
+        For Each nd As cNode In nodes
+            If nd.style.className = classId Then nd.style.className = newClassId
+        Next
+        For Each ed As cEdge In edges.Values
+            If ed.style.className = classId Then ed.style.className = newClassId
+        Next
     End Sub
     Public ReadOnly Property settings As cPropertyGraph
         Get

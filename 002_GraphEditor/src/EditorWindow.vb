@@ -543,7 +543,7 @@ Public Class EditorWindow
             If Not IO.Path.IsPathRooted(path) Then
                 ' A relative image path is resolved against the folder of openedFile, which must
                 ' already be set.
-                path = openedFile.Substring(0, openedFile.LastIndexOf("\")) & "\" & imagePath
+                path = IO.Path.Combine(IO.Path.GetDirectoryName(openedFile), imagePath)
             End If
             Dim newImage As Image = Image.FromFile(path)
             Dim newAlpha As Graphics = Graphics.FromImage(newImage)
