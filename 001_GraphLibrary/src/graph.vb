@@ -334,10 +334,16 @@ Partial Public Class Graph
     ''' pulls them together. Two nodes on the same spot are pushed in a random direction.
     ''' </summary>
     Private Sub _pushApart(ByVal n1 As cNode, ByVal n2 As cNode, ByVal force As Single)
-        Dim length As Single = CSng(Math.Sqrt(_squaredDistance(n1, n2)))
-        Dim angle As Double = 2 * Math.PI * Rnd()
-        Dim dx As Single = If(n1.pos = n2.pos, CSng(Math.Cos(angle)), (n2.pos.X - n1.pos.X) / length)
-        Dim dy As Single = If(n1.pos = n2.pos, CSng(Math.Sin(angle)), (n2.pos.Y - n1.pos.Y) / length)
+        Dim dx, dy As Single
+        If n1.pos = n2.pos Then
+            Dim angle As Double = 2 * Math.PI * Rnd()
+            dx = CSng(Math.Cos(angle))
+            dy = CSng(Math.Sin(angle))
+        Else
+            Dim length As Single = CSng(Math.Sqrt(_squaredDistance(n1, n2)))
+            dx = (n2.pos.X - n1.pos.X) / length
+            dy = (n2.pos.Y - n1.pos.Y) / length
+        End If
         n1.netForce = New PointF(n1.netForce.X - dx * force, n1.netForce.Y - dy * force)
         n2.netForce = New PointF(n2.netForce.X + dx * force, n2.netForce.Y + dy * force)
     End Sub
