@@ -13,16 +13,16 @@ Public Class cStyle
         Me.type = type
 
         If value <> "" Then
-            ' Spaces are removed from the whole text before splitting, so they are also lost
-            ' inside values such as font names.
-            Dim Items As String() = value.Replace(" ", "").Split(";"c)
+            ' Spaces around each name and value are trimmed; those inside a value, such as a font
+            ' name, are kept.
+            Dim Items As String() = value.Split(";"c)
             For Each Item As String In Items
-                If Item <> "" Then
+                If Item.Trim <> "" Then
                     ' A failing item is skipped silently. This covers a missing value after ':', a
                     ' bad number or colour, and a repeated name, because Add throws on duplicates.
                     ' For repeats, the first occurrence wins.
                     Try
-                        Dim vals As String() = Item.Split(":"c)
+                        Dim vals As String() = Array.ConvertAll(Item.Split(":"c), Function(part) part.Trim)
                         Select Case vals(0)
                             Case "color", "background", "labelcolor", "labelbackground"
                                 style.Add(vals(0), ColorTranslator.FromHtml(vals(1)))

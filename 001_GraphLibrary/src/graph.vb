@@ -147,8 +147,8 @@ Partial Public Class Graph
         Dim counter As Integer = 0
         Dim nodesToLoad As New List(Of String)
 
-        ' The array is sized for maxNodes slots while nodes are created, and it is trimmed to the
-        ' real count at 163.
+        ' The array is sized for maxNodes slots while nodes are created, grows by maxNodes when they
+        ' are full, and is trimmed to the real count after the edge loop.
         ReDim nodes(maxNodes - 1)
 
         ' An edges element with no child elements is read as a comma-separated short list and
@@ -174,6 +174,7 @@ Partial Public Class Graph
                 ' a=0, b=1, c=2.
                 For Each sNode As String In New List(Of String)({regexMatch.Groups(1).Value, regexMatch.Groups(3).Value})
                     If Not nodesIndex.ContainsKey(sNode) Then
+                        If counter > nodes.GetUpperBound(0) Then ReDim Preserve nodes(counter + maxNodes - 1)
                         _addNode(counter, nodesToLoad, sNode, randomPositions)
                         counter += 1
                     End If
@@ -419,6 +420,7 @@ Partial Public Class Graph
             ' the visible area.
             e.Graphics.DrawLine(pen, Me.center.X, 0, Me.center.X, e.ClipRectangle.Height / scale)
             e.Graphics.DrawLine(pen, 0, Me.center.Y, e.ClipRectangle.Width / scale, Me.center.Y)
+            pen.Dispose()
         End If
         If axesCenter Then  'axes center
             e.Graphics.DrawLine(Pens.DimGray, Me.center.X - 10, Me.center.Y, Me.center.X + 10, Me.center.Y)
@@ -462,6 +464,8 @@ Partial Public Class Graph
                 gs(0).DrawLine(pn, center.X + nodes(n1).pos.X, center.Y + nodes(n1).pos.Y, center.X + nodes(n2).pos.X, center.Y + nodes(n2).pos.Y)
             End If
         Next
+        pn.Dispose()
+        myArrow.Dispose()
 
         ' Nodes are drawn after edges so that they cover the line ends.
         For i As Integer = 0 To nodes.GetUpperBound(0)
@@ -475,13 +479,16 @@ Partial Public Class Graph
     Private Sub drawNode(ByVal g As Graphics, ByVal node As cNode)
         Dim size As Integer = node.style("size")
         'draw node
-        g.FillEllipse(New SolidBrush(node.style("background")), center.X + node.pos.X - size, center.Y + node.pos.Y - size, size * 2, size * 2)
+        Using brush As New SolidBrush(node.style("background"))
+            g.FillEllipse(brush, center.X + node.pos.X - size, center.Y + node.pos.Y - size, size * 2, size * 2)
+        End Using
         If node.style("width") > 0 Then
             'draw an edge
             Dim pen As Pen
             pen = New Pen(CType(node.style("color"), Color), CSng(node.style("width")))
             pen.DashStyle = node.style("dashstyle")
             g.DrawEllipse(pen, center.X + node.pos.X - size, center.Y + node.pos.Y - size, size * 2, size * 2)
+            pen.Dispose()
         End If
 
         'label
@@ -500,8 +507,11 @@ Partial Public Class Graph
 
             labelRect.X -= 1
             labelRect.Width += 2
-            g.FillRectangle(New SolidBrush(labelExact), labelRect)
+            Using brush As New SolidBrush(labelExact)
+                g.FillRectangle(brush, labelRect)
+            End Using
             g.DrawString(nodeid, font, textBrush, CType(center.X + node.pos.X + 7, Single), CType(center.Y + node.pos.Y + 4, Single))
+            textBrush.Dispose()
         End If
         If node.isLocked Then
             'draw a line around
@@ -509,6 +519,7 @@ Partial Public Class Graph
             Dim pen As New Pen(Color.Gray)
             pen.DashStyle = DashStyle.Dot
             g.DrawEllipse(pen, center.X + node.pos.X - diameter, center.Y + node.pos.Y - diameter, diameter * 2, diameter * 2)
+            pen.Dispose()
         End If
 
     End Sub
