@@ -107,6 +107,9 @@ Public Class EditorTests
         Dim saved = XElement.Load(file)
         Assert.Equal("70", saved.<nodes>.<node>.First().@x)
         Assert.Equal({"false", "fast", image}, saved.<editor>.<setting>.Select(Function(s) s.@value).ToArray())
+
+        window.MenuFileNew.PerformClick()
+        Assert.False(window.MenuFileSave.Enabled)
     End Sub
 
     <Fact>

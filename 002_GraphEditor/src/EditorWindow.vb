@@ -270,6 +270,7 @@ Public Class EditorWindow
                 For i As Integer = 0 To canvas.Width + 30 Step 30
                     e.Graphics.DrawLine(gridPen, i + graph.settings.center.X Mod 30, 0, i + graph.settings.center.X Mod 30, e.ClipRectangle.Height / graph.settings.scale)
                 Next
+                gridPen.Dispose()
             End If
 
             If selectedNodeMouseOver >= 0 Then
@@ -286,6 +287,7 @@ Public Class EditorWindow
                 selectionPen.DashPattern = New Single() {10, 5}
                 selectionPen.Width = 2
                 e.Graphics.DrawEllipse(selectionPen, rect)
+                selectionPen.Dispose()
 
             End If
 
@@ -297,6 +299,7 @@ Public Class EditorWindow
         If (selectedNode > -1) AndAlso (Control.ModifierKeys And Keys.Control) <> Nothing Then
             Dim linkPen As New Pen(Color.Red, 2)
             e.Graphics.DrawLine(linkPen, (graph.settings.center.X + graph.node(selectedNode).position.X) * graph.settings.scale, (graph.settings.center.Y + graph.node(selectedNode).position.Y) * graph.settings.scale, canvasMousePosition.X * graph.settings.scale, canvasMousePosition.Y * graph.settings.scale)
+            linkPen.Dispose()
             canvas.Cursor = Cursors.Cross
         Else
             canvas.Cursor = Cursors.Default
@@ -425,7 +428,7 @@ Public Class EditorWindow
                 Dim nameParts As String() = ListView1.SelectedItems.Item(0).Name.Split("-"c)
                 If graph.edgeRemove(Convert.ToInt32(nameParts(0)), Convert.ToInt32(nameParts(1))) Then
                     canvas.Invalidate()
-                    loadEdges()
+                    loadEdges(selectedNode)
                 End If
             End If
         End If
@@ -499,6 +502,10 @@ Public Class EditorWindow
                 Case "speed"
                     If editor.@value = "fast" Then
                         MenuOrganizationSpeedFast.Checked = True
+                    ElseIf editor.@value = "slow" Then
+                        MenuOrganizationSpeedSlow.Checked = True
+                    ElseIf editor.@value = "normal" Then
+                        MenuOrganizationSpeedNormal.Checked = True
                     End If
             End Select
         Next
@@ -520,6 +527,8 @@ Public Class EditorWindow
         PropertyGrid1.SelectedObject = graph.settings
         canvas.BackColor = graph.settings.color
         reloadloadBackgroundImage()
+        ' The new diagram has no file yet, so Save waits for the next Open.
+        MenuFileSave.Enabled = False
     End Sub
 
     Private Sub MenuViewSetImage_Click(sender As System.Object, e As System.EventArgs) Handles MenuViewSetImage.Click
@@ -537,6 +546,7 @@ Public Class EditorWindow
 
     Private Sub reloadloadBackgroundImage()
         If imagePath = "" Then
+            If canvasImage IsNot Nothing Then canvasImage.Dispose()
             canvasImage = Nothing
         Else
             Dim path As String = imagePath
@@ -550,7 +560,11 @@ Public Class EditorWindow
             ' The tint uses graph.settings.color as it is at load time, so any later color change
             ' needs this method to run again.
             Dim newBack As Drawing.Color = Color.FromArgb(255 - imageOpacity, graph.settings.color)
-            newAlpha.FillRectangle(New SolidBrush(newBack), 0, 0, newImage.Width, newImage.Height)
+            Using newBrush As New SolidBrush(newBack)
+                newAlpha.FillRectangle(newBrush, 0, 0, newImage.Width, newImage.Height)
+            End Using
+            newAlpha.Dispose()
+            If canvasImage IsNot Nothing Then canvasImage.Dispose()
             canvasImage = newImage
         End If
 
@@ -669,13 +683,12 @@ Public Class EditorWindow
 
     Private Sub exportImage(path As String, format As System.Drawing.Imaging.ImageFormat)
         Try
-            Dim exportBitmap As New Bitmap(canvas.Width, canvas.Height)
-            Dim g As Graphics = Graphics.FromImage(exportBitmap)
-            ' Renders the canvas at its current size through its own paint, so the export matches
-            ' the view on screen.
-            canvas.DrawToBitmap(exportBitmap, New Rectangle(0, 0, canvas.Width, canvas.Height))
-            exportBitmap.Save(path, format)
-            exportBitmap.Dispose()
+            Using exportBitmap As New Bitmap(canvas.Width, canvas.Height), g As Graphics = Graphics.FromImage(exportBitmap)
+                ' Renders the canvas at its current size through its own paint, so the export matches
+                ' the view on screen.
+                canvas.DrawToBitmap(exportBitmap, New Rectangle(0, 0, canvas.Width, canvas.Height))
+                exportBitmap.Save(path, format)
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
