@@ -22,6 +22,6 @@ Friend Class cClassesNames
             classList.Add(s(0))
         Next
 
-        Return New System.ComponentModel.TypeConverter.StandardValuesCollection(CType(classList, System.Collections.ICollection))
+        Return New System.ComponentModel.TypeConverter.StandardValuesCollection(classList)
     End Function
 End Class

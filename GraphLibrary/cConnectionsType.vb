@@ -14,13 +14,12 @@ Friend Class cConnectionsType
     End Function
 
     Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
-        ' Upper bound 3 gives four slots, indices 0 to 3.
         Dim connectionsType(3) As String
         connectionsType(0) = "-"
         connectionsType(1) = "<"
         connectionsType(2) = ">"
         connectionsType(3) = "="
 
-        Return New System.ComponentModel.TypeConverter.StandardValuesCollection(CType(connectionsType, System.Collections.ICollection))
+        Return New System.ComponentModel.TypeConverter.StandardValuesCollection(connectionsType)
     End Function
 End Class

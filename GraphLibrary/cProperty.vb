@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.Drawing
 
 ''' <summary>
 ''' obj is late bound and must expose a style member, otherwise each property fails at run time.

@@ -17,7 +17,7 @@ Public MustInherit Class cPropertyBase
     <Category("Label"), Description("The label text is name")> _
     Public Property labelTextByName As Boolean
         Get
-            Return CBool(obj.style.item("byname"))
+            Return obj.style.item("byname")
         End Get
         Set(ByVal val As Boolean)
             obj.style.item("byname") = val

@@ -30,16 +30,16 @@ Public Class cStyle
                                 style.Add(vals(0), Convert.ToInt32(vals(1)))
                             Case "dashstyle"
                                 Dim x As ComponentModel.TypeConverter = ComponentModel.TypeDescriptor.GetConverter(GetType(Drawing2D.DashStyle))
-                                style.Add("dashstyle", CType(x.ConvertFromString(vals(1)), Drawing2D.DashStyle))
+                                style.Add("dashstyle", x.ConvertFromString(vals(1)))
                             Case "font"
                                 Dim x As ComponentModel.TypeConverter = ComponentModel.TypeDescriptor.GetConverter(GetType(Font))
                                 ' A font's own ';' is written as '/' because ';' separates items.
                                 ' getStyleValueAsString turns it back.
-                                style.Add("font", CType(x.ConvertFromString(vals(1).Replace("/", ";")), Font))
+                                style.Add("font", x.ConvertFromString(vals(1).Replace("/", ";")))
 
                             Case "label", "byname"
                                 ' Any value other than "true" (case-insensitive) gives False.
-                                style.Add(vals(0), CBool(vals(1).ToLower = "true"))
+                                style.Add(vals(0), vals(1).ToLower = "true")
 
                             Case Else
                                 ' An unknown name shows a message box and parsing carries on with

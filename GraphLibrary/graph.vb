@@ -1,7 +1,5 @@
-Imports System.Drawing
 Imports System.Drawing.Drawing2D
 Imports System.Text.RegularExpressions
-Imports System.Windows.Forms
 Partial Public Class Graph
     Public Enum gravitationType
         none = 0
@@ -145,7 +143,7 @@ Partial Public Class Graph
         edges.Clear()
 
         Dim counter As Integer = 0
-        Dim nodesToLoad As New List(Of String)
+        Dim nodePositions As New List(Of String)
 
         ' The array is sized for maxNodes slots while nodes are created, grows by maxNodes when they
         ' are full, and is trimmed to the real count after the edge loop.
@@ -175,7 +173,7 @@ Partial Public Class Graph
                 For Each sNode As String In New List(Of String)({regexMatch.Groups(1).Value, regexMatch.Groups(3).Value})
                     If Not nodesIndex.ContainsKey(sNode) Then
                         If counter > nodes.GetUpperBound(0) Then ReDim Preserve nodes(counter + maxNodes - 1)
-                        _addNode(counter, nodesToLoad, sNode, randomPositions)
+                        _addNode(counter, nodePositions, sNode, randomPositions)
                         counter += 1
                     End If
                 Next
@@ -382,8 +380,6 @@ Partial Public Class Graph
 
         Dim n1, n2 As Integer
 
-        Dim sizeAperc As Integer = 0 'painting area
-
         Dim allowedWidth, allowedHeight As Integer
         If TypeOf sender Is PictureBox Then
             With DirectCast(sender, PictureBox)
@@ -400,12 +396,9 @@ Partial Public Class Graph
         End If
 
 
-        Dim gs As Graphics()
-        ReDim gs(0)
-        gs(0) = e.Graphics
         ' Only scales below 1 are applied. autoScale never produces a value above 1.
         If scale < 1 Then
-            gs(0).ScaleTransform(scale, scale)
+            e.Graphics.ScaleTransform(scale, scale)
         End If
 
         'axes
@@ -428,7 +421,7 @@ Partial Public Class Graph
         End If
 
         Dim pn As New Pen(Color.Blue)
-        Dim myArrow As New System.Drawing.Drawing2D.AdjustableArrowCap(5 * scale, 10 * scale)
+        Dim myArrow As New AdjustableArrowCap(5 * scale, 10 * scale)
         For Each sr As KeyValuePair(Of String, cEdge) In edges
             Dim splitted() As String = sr.Key.Split("-"c)
             n1 = splitted(0)
@@ -440,28 +433,28 @@ Partial Public Class Graph
 
             If n1 = n2 Then
                 'link to itself - style will be different
-                pn.EndCap = Drawing2D.LineCap.Flat
-                pn.StartCap = Drawing2D.LineCap.Flat
+                pn.EndCap = LineCap.Flat
+                pn.StartCap = LineCap.Flat
                 ' A self-loop is drawn as an ellipse four sizes wide and three sizes tall,
                 ' anchored at the node centre, with the width passed negated.
-                gs(0).DrawEllipse(pn, center.X + nodes(n1).pos.X + 0, center.Y + nodes(n1).pos.Y - 0, -nodes(n1).style("size") * 4, nodes(n1).style("size") * 3)
+                e.Graphics.DrawEllipse(pn, center.X + nodes(n1).pos.X, center.Y + nodes(n1).pos.Y, -nodes(n1).style("size") * 4, nodes(n1).style("size") * 3)
             Else
                 Select Case sr.Value.type
                     Case "<"
                         pn.CustomStartCap = myArrow
-                        pn.EndCap = Drawing2D.LineCap.Flat
+                        pn.EndCap = LineCap.Flat
                     Case ">"
-                        pn.StartCap = Drawing2D.LineCap.Flat
+                        pn.StartCap = LineCap.Flat
                         pn.CustomEndCap = myArrow
                     Case "="
                         pn.CustomStartCap = myArrow
                         pn.CustomEndCap = myArrow
                     Case Else
-                        pn.EndCap = Drawing2D.LineCap.Flat
-                        pn.StartCap = Drawing2D.LineCap.Flat
+                        pn.EndCap = LineCap.Flat
+                        pn.StartCap = LineCap.Flat
                 End Select
 
-                gs(0).DrawLine(pn, center.X + nodes(n1).pos.X, center.Y + nodes(n1).pos.Y, center.X + nodes(n2).pos.X, center.Y + nodes(n2).pos.Y)
+                e.Graphics.DrawLine(pn, center.X + nodes(n1).pos.X, center.Y + nodes(n1).pos.Y, center.X + nodes(n2).pos.X, center.Y + nodes(n2).pos.Y)
             End If
         Next
         pn.Dispose()
@@ -469,11 +462,7 @@ Partial Public Class Graph
 
         ' Nodes are drawn after edges so that they cover the line ends.
         For i As Integer = 0 To nodes.GetUpperBound(0)
-            For j As Integer = 0 To 0
-                If gs(j) IsNot Nothing Then
-                    drawNode(gs(j), nodes(i))
-                End If
-            Next
+            drawNode(e.Graphics, nodes(i))
         Next
     End Sub
     Private Sub drawNode(ByVal g As Graphics, ByVal node As cNode)
@@ -493,10 +482,10 @@ Partial Public Class Graph
 
         'label
         If node.style("label") Then
-            Dim nodeid As String = If(node.style("byname"), node.id, node.title)
+            Dim labelText As String = If(node.style("byname"), node.id, node.title)
             Dim font = node.style("font")
             Dim textBrush As New SolidBrush(node.style("labelcolor"))
-            Dim textSize As SizeF = g.MeasureString(nodeid, font)
+            Dim textSize As SizeF = g.MeasureString(labelText, font)
             ' labelopacity is used as the alpha channel and must be within 0 to 255. The default
             ' of 100 is about 39 percent opaque.
             Dim labelExact As Color = Color.FromArgb(node.style("labelopacity"), CType(node.style("labelbackground"), Color))
@@ -510,7 +499,7 @@ Partial Public Class Graph
             Using brush As New SolidBrush(labelExact)
                 g.FillRectangle(brush, labelRect)
             End Using
-            g.DrawString(nodeid, font, textBrush, CType(center.X + node.pos.X + 7, Single), CType(center.Y + node.pos.Y + 4, Single))
+            g.DrawString(labelText, font, textBrush, center.X + node.pos.X + 7, center.Y + node.pos.Y + 4)
             textBrush.Dispose()
         End If
         If node.isLocked Then
@@ -568,7 +557,7 @@ Partial Public Class Graph
         For Each ed As KeyValuePair(Of String, cEdge) In edges
             Dim spp As String() = ed.Key.Split("-"c)
             ' This first pass drops every edge touching the removed node, including its self-loop.
-            ' Because of that, the re-keyed edges added at 442 cannot collide with an existing
+            ' Because of that, the re-keyed edges added below cannot collide with an existing
             ' key.
             If Convert.ToInt32(spp(0)) = nodeIndex OrElse Convert.ToInt32(spp(1)) = nodeIndex Then
                 'remove this edge
