@@ -84,7 +84,7 @@ Public Class EditorWindow
         canvas.Invalidate()
     End Sub
 
-    Private Sub Form1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles canvas.KeyDown
+    Private Sub canvas_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles canvas.KeyDown
         If e.KeyCode = Keys.Delete Then
             If selectedNode > -1 Then
                 graph.nodeRemove(selectedNode)
@@ -307,7 +307,7 @@ Public Class EditorWindow
 
     End Sub
 
-    Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles OrgTimer.Tick
+    Private Sub OrgTimer_Tick(sender As System.Object, e As System.EventArgs) Handles OrgTimer.Tick
         If graph IsNot Nothing Then
             ' Runs one organize step per tick. OrgTimer.Interval sets the pace: 100, 50 or 10 ms
             ' for slow, normal and fast.
@@ -323,7 +323,7 @@ Public Class EditorWindow
                     ' The image overlay is baked with the background color, so the image is
                     ' rebuilt along with the color.
                     canvas.BackColor = graph.settings.color
-                    reloadloadBackgroundImage()
+                    reloadBackgroundImage()
             End Select
         End If
         canvas.Invalidate()
@@ -362,11 +362,9 @@ Public Class EditorWindow
         If e.Delta > 0 AndAlso graph.settings.scale < 1 Then
 
             graph.settings.scale += 0.05
-            graph.settings.scale = graph.settings.scale
             graph.settings.center = New Point(graph.settings.center.X - graph.settings.center.X * 0.05, graph.settings.center.Y - graph.settings.center.Y * 0.05)
         ElseIf e.Delta <= 0 AndAlso graph.settings.scale > 0.1 Then
             graph.settings.scale -= 0.05
-            graph.settings.scale = graph.settings.scale
             graph.settings.center = New Point(graph.settings.center.X + graph.settings.center.X * 0.05, graph.settings.center.Y + graph.settings.center.Y * 0.05)
         End If
         canvas.Invalidate()
@@ -422,8 +420,7 @@ Public Class EditorWindow
     End Sub
 
     Private Sub ListView1_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles ListView1.KeyUp
-        ' 46 is the Delete key code.
-        If e.KeyValue = 46 Then 'delete
+        If e.KeyCode = Keys.Delete Then
             If ListView1.SelectedItems.Count > 0 Then
                 Dim nameParts As String() = ListView1.SelectedItems.Item(0).Name.Split("-"c)
                 If graph.edgeRemove(Convert.ToInt32(nameParts(0)), Convert.ToInt32(nameParts(1))) Then
@@ -461,7 +458,7 @@ Public Class EditorWindow
 
     Private Sub loadGraph(path As String)
         Try
-            ' Set before parsing, because reloadloadBackgroundImage resolves relative image paths
+            ' Set before parsing, because reloadBackgroundImage resolves relative image paths
             ' against it.
             openedFile = path
             Dim readerSettings As New Xml.XmlReaderSettings()
@@ -512,7 +509,7 @@ Public Class EditorWindow
 
         ' Runs after canvas.BackColor and the settings are applied, because the overlay uses
         ' settings.color.
-        reloadloadBackgroundImage()
+        reloadBackgroundImage()
         canvas.Invalidate()
     End Sub
 
@@ -526,25 +523,25 @@ Public Class EditorWindow
         loadEdges()
         PropertyGrid1.SelectedObject = graph.settings
         canvas.BackColor = graph.settings.color
-        reloadloadBackgroundImage()
+        reloadBackgroundImage()
         ' The new diagram has no file yet, so Save waits for the next Open.
         MenuFileSave.Enabled = False
     End Sub
 
     Private Sub MenuViewSetImage_Click(sender As System.Object, e As System.EventArgs) Handles MenuViewSetImage.Click
-        Dim openDialoug As New OpenFileDialog
-        openDialoug.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
-        openDialoug.Filter = "PNG files (*.png)|*.png|JPG files (*.jpg)|*.jpg|All files (*.*)|*.*"
-        openDialoug.FilterIndex = 1
-        openDialoug.RestoreDirectory = True
-        If openDialoug.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            imagePath = openDialoug.FileName
-            reloadloadBackgroundImage()
+        Dim openDialog As New OpenFileDialog
+        openDialog.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
+        openDialog.Filter = "PNG files (*.png)|*.png|JPG files (*.jpg)|*.jpg|All files (*.*)|*.*"
+        openDialog.FilterIndex = 1
+        openDialog.RestoreDirectory = True
+        If openDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            imagePath = openDialog.FileName
+            reloadBackgroundImage()
             canvas.Invalidate()
         End If
     End Sub
 
-    Private Sub reloadloadBackgroundImage()
+    Private Sub reloadBackgroundImage()
         If imagePath = "" Then
             If canvasImage IsNot Nothing Then canvasImage.Dispose()
             canvasImage = Nothing
@@ -594,13 +591,13 @@ Public Class EditorWindow
     End Sub
 
     Private Sub MenuFileOpen_Click(sender As System.Object, e As System.EventArgs) Handles MenuFileOpen.Click
-        Dim openDialoug As New OpenFileDialog
-        openDialoug.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
-        openDialoug.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
-        openDialoug.FilterIndex = 1
-        openDialoug.RestoreDirectory = True
-        If openDialoug.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            loadGraph(openDialoug.FileName)
+        Dim openDialog As New OpenFileDialog
+        openDialog.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
+        openDialog.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
+        openDialog.FilterIndex = 1
+        openDialog.RestoreDirectory = True
+        If openDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            loadGraph(openDialog.FileName)
         End If
     End Sub
 
@@ -655,35 +652,35 @@ Public Class EditorWindow
         canvas.Invalidate()
     End Sub
 
-    Private Sub MenuFileExitItem_Click(sender As System.Object, e As System.EventArgs) Handles MenuFileExit.Click
+    Private Sub MenuFileExit_Click(sender As System.Object, e As System.EventArgs) Handles MenuFileExit.Click
         Application.Exit()
     End Sub
 
     Private Sub MenuFileSaveAs_Click(sender As System.Object, e As System.EventArgs) Handles MenuFileSaveAs.Click
-        Dim dialoug As New SaveFileDialog
-        dialoug.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
-        dialoug.Filter = "XML files (*.xml)|*.xml"
-        dialoug.FilterIndex = 1
-        dialoug.RestoreDirectory = True
-        If dialoug.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            saveGraph(dialoug.FileName)
+        Dim dialog As New SaveFileDialog
+        dialog.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
+        dialog.Filter = "XML files (*.xml)|*.xml"
+        dialog.FilterIndex = 1
+        dialog.RestoreDirectory = True
+        If dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            saveGraph(dialog.FileName)
         End If
     End Sub
 
     Private Sub exportImageDialog(filter As String, format As System.Drawing.Imaging.ImageFormat)
-        Dim dialoug As New SaveFileDialog
-        dialoug.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
-        dialoug.Filter = filter
-        dialoug.FilterIndex = 1
-        dialoug.RestoreDirectory = True
-        If dialoug.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            exportImage(dialoug.FileName, format)
+        Dim dialog As New SaveFileDialog
+        dialog.InitialDirectory = Application.StartupPath & "\..\..\..\data\"
+        dialog.Filter = filter
+        dialog.FilterIndex = 1
+        dialog.RestoreDirectory = True
+        If dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            exportImage(dialog.FileName, format)
         End If
     End Sub
 
     Private Sub exportImage(path As String, format As System.Drawing.Imaging.ImageFormat)
         Try
-            Using exportBitmap As New Bitmap(canvas.Width, canvas.Height), g As Graphics = Graphics.FromImage(exportBitmap)
+            Using exportBitmap As New Bitmap(canvas.Width, canvas.Height)
                 ' Renders the canvas at its current size through its own paint, so the export matches
                 ' the view on screen.
                 canvas.DrawToBitmap(exportBitmap, New Rectangle(0, 0, canvas.Width, canvas.Height))
@@ -699,7 +696,7 @@ Public Class EditorWindow
         exportImageDialog("PNG files (*.png)|*.png", System.Drawing.Imaging.ImageFormat.Png)
     End Sub
 
-    Private Sub MenuFileExporJPEG_Click(sender As System.Object, e As System.EventArgs) Handles MenuFileExportJPEG.Click
+    Private Sub MenuFileExportJPEG_Click(sender As System.Object, e As System.EventArgs) Handles MenuFileExportJPEG.Click
         exportImageDialog("JPEG files (*.jpg)|*.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
     End Sub
 
